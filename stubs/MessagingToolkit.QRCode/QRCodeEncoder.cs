@@ -1,6 +1,7 @@
 // Stand-in for the MessagingToolkit.QRCode library, which NuGet does not serve: only the members that
 // bed (001_Barcode) and QR (002_QR) call. Encoding is handed on to the QRCoder package.
 using System.Drawing;
+using System.IO;
 using QRCoder;
 
 namespace MessagingToolkit.QRCode.Codec
@@ -22,7 +23,8 @@ namespace MessagingToolkit.QRCode.Codec
         {
             QRCodeData data = new QRCodeGenerator().CreateQrCode(content, (QRCodeGenerator.ECCLevel)QRCodeErrorCorrect,
                 true /* byte mode */, false, QRCodeGenerator.EciMode.Default, QRCodeVersion == 0 ? -1 : QRCodeVersion);
-            return new QRCoder.QRCode(data).GetGraphic(QRCodeScale);
+            // A BMP drawn pixel by pixel: GDI+ drawing under Mono widens each module by a pixel.
+            return new Bitmap(new MemoryStream(new BitmapByteQRCode(data).GetGraphic(QRCodeScale)));
         }
     }
 }
