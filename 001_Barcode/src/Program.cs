@@ -91,8 +91,6 @@ namespace Barcode
 						// setup encoder:
 						QRCodeEncoder _encoder = new QRCodeEncoder();
 						_encoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.BYTE;
-						// Scale 3 sets the module size, so the encoded image's pixel size follows
-						// from scale and version rather than from the width and height arguments.
 						_encoder.QRCodeScale = 3;
 						// Fixing version 4 with error correction H caps the byte payload; the
 						// usage help limits data to 16 characters.
@@ -103,10 +101,8 @@ namespace Barcode
 						_img = _encoder.Encode(_data);
 
 						// get bitmap size:
-						_w = _img.Width;
-						// The saved bitmap takes the encoder's own size; the ImageWidth and
-						// ImageHeight arguments are read and echoed but never applied.
-						_h = _img.Height;
+						_w = Convert.ToInt32(_width);
+						_h = Convert.ToInt32(_height);
 
 						// save encoded image to file:
 						_bitmap = new Bitmap(_img, new Size(_w, _h));

@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Reflection;
 using Xunit;
@@ -25,10 +26,12 @@ namespace Barcode.Tests
         }
 
         [Fact]
-        public void EncodeThenDecodeGivesTheDataBack()
+        public void EncodeThenDecodeGivesTheDataBackAtTheAskedSize()
         {
             string file = Path.GetTempFileName();
             Assert.EndsWith("...OK\n", Bed("/e", "ABCD690305106107", file, "128", "128"));
+            using (Image image = Image.FromFile(file))
+                Assert.Equal(new Size(128, 128), image.Size);
             Assert.Contains("decode=[ABCD690305106107]", Bed("/d", file));
         }
 
@@ -46,6 +49,7 @@ namespace Barcode.Tests
         {
             Assert.Contains("ERROR:", Bed("/d", "missing.bmp"));
             Assert.Contains("ERROR:", Bed("/e", new string('A', 35), Path.GetTempFileName(), "128", "128"));
+            Assert.Contains("ERROR:", Bed("/e", "HELLO", Path.GetTempFileName(), "abc", "128"));
         }
     }
 }
