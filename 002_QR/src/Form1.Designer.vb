@@ -39,6 +39,7 @@ Partial Class Form1
         Me.ClientSize = New System.Drawing.Size(252, 257)
         Me.Controls.Add(Me.StartUP)
         Me.Name = "Form1"
+        Me.ShowInTaskbar = False
         Me.Text = "Form1"
         Me.ResumeLayout(False)
         Me.PerformLayout()

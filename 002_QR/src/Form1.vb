@@ -6,22 +6,21 @@ Public Class Form1
     Dim filename, data, database
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.WindowState = FormWindowState.Minimized
         Me.ShowInTaskbar = False
         Me.Hide()
 
-        Dim sProcessCommand As String = Application.StartupPath & ("\Function.txt")
+        Dim sProcessCommand As String = Path.Combine(Application.StartupPath, "Function.txt")
         ' Waits on Data.txt with no time limit. The helper returns only once the file opens, so
         ' this branch runs whenever the wait ends.
-        If waitforFileAvailable(Application.StartupPath & ("\Data.txt")) Then
-            sProcessCommand = Application.StartupPath & ("\Data.txt")
+        If waitforFileAvailable(Path.Combine(Application.StartupPath, "Data.txt")) Then
+            sProcessCommand = Path.Combine(Application.StartupPath, "Data.txt")
 
             Dim mystream As StreamReader = New StreamReader(sProcessCommand)
             Dim no = mystream.ReadLine
             Dim Text = mystream.ReadLine
             mystream.Close()
 
-            GetImage(Text, Application.StartupPath & ("\Images\QR" & no & ".jpg"))
+            GetImage(Text, Path.Combine(Application.StartupPath, "Images", "QR" & no & ".jpg"))
 
             Me.Close()
             Application.Exit()
