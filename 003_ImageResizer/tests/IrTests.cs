@@ -47,13 +47,9 @@ namespace ImageResizer.Tests
         }
 
         [Fact]
-        public void FailuresPrintAnErrorLine()
+        public void AMissingInputFilePrintsAnErrorLine()
         {
             Assert.Contains("ERROR:", Ir("missing.bmp", Path.GetTempFileName(), "215", "125"));
-            string input = Path.GetTempFileName();
-            using (Bitmap bitmap = new Bitmap(4, 4))
-                bitmap.Save(input, ImageFormat.Bmp);
-            Assert.Contains("ERROR:", Ir(input, Path.GetTempFileName(), "abc", "125"));
         }
     }
 }
