@@ -31,7 +31,7 @@ Public Class Form1
     Public Function GetImage(ByVal Data As String, ByVal FileName As String)
         Dim i As Integer = 0
         Dim flag As Boolean = False
-        ' Retries every 100 ms until the image saves, with no attempt limit.
+        ' Retries every 100 ms until the image saves; after ten failed attempts the error is thrown.
         While (flag = False)
             Try
                 Dim oQrCodeEncoder As New QRCodeEncoder()
@@ -46,6 +46,7 @@ Public Class Form1
                 GC.Collect()
                 Thread.Sleep(100)
                 i = i + 1
+                If i = 10 Then Throw
             End Try
         End While
     End Function
@@ -57,9 +58,9 @@ Public Class Form1
         Dim IsFileReadable As Boolean = False
         While (IsFileReadable = False)
             Try
-                ' Opening fails while the file is missing or another process holds it open, so
-                ' success means the writer is done with it.
-                Dim fs As New FileStream(fileName, FileMode.Open)
+                ' Opening fails while the file is missing or another process holds it open for
+                ' writing, so success means the writer is done with it.
+                Dim fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
                 fs.Close()
                 IsFileReadable = True
 
