@@ -25,6 +25,7 @@ namespace ImageResizer
                     // The new Bitmap is drawn from img at the given size, so aspect ratio is not
                     // kept; zero or negative sizes throw and land in the catch.
                     Bitmap bitmap = new Bitmap(img, new Size(width, height));
+                    img.Dispose();
                     bitmap.Save(outputFile, System.Drawing.Imaging.ImageFormat.Bmp);
                     Console.Write("OK\n");
                 } catch (Exception ex) {
