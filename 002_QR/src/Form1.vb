@@ -37,8 +37,8 @@ Public Class Form1
                 Dim oQrCodeEncoder As New QRCodeEncoder()
                 oQrCodeEncoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.BYTE
                 oQrCodeEncoder.QRCodeErrorCorrect = QRCodeEncoder.ERROR_CORRECTION.M
-                oQrCodeEncoder.QRCodeScale = Convert.ToInt16(4)
-                oQrCodeEncoder.QRCodeVersion = Convert.ToInt16(0)
+                oQrCodeEncoder.QRCodeScale = 4
+                oQrCodeEncoder.QRCodeVersion = 0
                 Dim m_Image As Image = oQrCodeEncoder.Encode(Data)
                 m_Image.Save(FileName, ImageFormat.Jpeg)
                 Return m_Image
