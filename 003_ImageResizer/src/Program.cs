@@ -15,7 +15,7 @@ namespace ImageResizer
                 string outputFile = args[1];
                 string widthText = args[2];
                 string heightText = args[3];
-                Console.Write(("\nResizing [" + inputFile + "] to [" + outputFile + "] at [" + widthText + "x") + heightText + "]...");
+                Console.Write("\nResizing [" + inputFile + "] to [" + outputFile + "] at [" + widthText + "x" + heightText + "]...");
                 try {
                     Image img = Image.FromFile(inputFile);
                     // Parsing comes after loading, so a missing input file is reported before a
